@@ -537,7 +537,7 @@ exitident:
                (My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData + "\", _
                Microsoft.VisualBasic.FileIO.SearchOption.SearchAllSubDirectories, ({Mid(tempName, 1, 13) + "*.img"}))
 
-            My.Computer.FileSystem.DeleteFile(I, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
+            Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(I, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
                                               Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
         Next
         FileCopy(Filename.Text, My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData + "\" + tempName)
@@ -671,7 +671,7 @@ exitident:
         autoupdatelabel.Visible = True
         Doevents()
         On Error GoTo dirgoto
-        Dim ftp As New FTP.FTPclient("ftp.strato.com/", "www.firmware-host.example", "FTP_PASSWORD")
+        Dim ftp As New FTP.FTPclient(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DH8Twin", "ftpserver", "ftp.strato.com/"), "www.firmware-host.example", "FTP_PASSWORD")
         Dim d As FTP.FTPdirectory = ftp.ListDirectoryDetail("/software kopfstationen/firmware dh8twin/*.img")
 
         If d.Count > 0 Then
@@ -680,7 +680,7 @@ exitident:
                  (My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData, _
                  Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, ({"*.img"}))
 
-                My.Computer.FileSystem.DeleteFile(I, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
+                Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(I, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
                                                   Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
             Next
 
@@ -713,7 +713,7 @@ dirgoto:
             Dim I As Object, respose, str As Object
             str = InputBox("Password", "Upload Software")
             On Error GoTo dirgoto
-            Dim ftp As New FTP.FTPclient("ftp.strato.com/", "www.firmware-host.example", str)
+            Dim ftp As New FTP.FTPclient(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DH8Twin", "ftpserver", "ftp.strato.com/"), "www.firmware-host.example", str)
             Dim d As FTP.FTPdirectory = ftp.ListDirectoryDetail("/software kopfstationen/firmware dh8twin/*.img")
             If d.Count > 0 Then
                 Dim f As FTP.FTPfileInfo = d(0)
