@@ -21,7 +21,7 @@ Partial Class Hauptform
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Hauptform))
-        Me.SP1 = New System.IO.Ports.SerialPort(Me.components)
+        Me.SP1 = New DH8Twin.MonoSerialPort(Me.components)
         Me.Infotext = New System.Windows.Forms.TextBox()
         Me.Filename = New System.Windows.Forms.TextBox()
         Me.Openfilebut = New System.Windows.Forms.Button()
@@ -869,7 +869,7 @@ Partial Class Hauptform
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents SP1 As System.IO.Ports.SerialPort
+    Friend WithEvents SP1 As DH8Twin.MonoSerialPort
     Friend WithEvents Infotext As System.Windows.Forms.TextBox
     Friend WithEvents Filename As System.Windows.Forms.TextBox
     Friend WithEvents Openfilebut As System.Windows.Forms.Button

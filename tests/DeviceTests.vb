@@ -1,0 +1,126 @@
+'Jobs that talk to the base unit, through the shown main window and the device stand-in.
+Public Class DeviceTests
+
+    <Fact>
+    Public Sub ChoosingAPortStoresItAndTheNextJobUsesIt()
+        StartDevice("0.12", "1=TDB/01.20")
+        My.Computer.Registry.SetValue(Key, "comport", "com1")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.comportbox.SelectedItem = "/dev/ttyUSB0"
+                Assert.Equal("/dev/ttyUSB0", My.Computer.Registry.GetValue(Key, "comport", ""))
+                form.slot1.Checked = True
+                form.SetSlots.PerformClick()
+                Assert.Contains("base tx10: mask 1 routed 1", DeviceSaid())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SetSlotsOnAnOlderBaseUnitSendsMasksAndRoutesTheFirstPosition()
+        StartDevice("0.12")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.slot2.Checked = True
+                form.slot5b.Checked = True
+                form.SetSlots.PerformClick()
+                Assert.Contains("base ul04: mask 4 routed 0", DeviceSaid())
+                Assert.Contains("base uh02: mask 204 routed 0", DeviceSaid())
+                Assert.Contains("base tx12: mask 204 routed 3", DeviceSaid())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SetSlotsOnBaseUnit13SendsSAndThreeBytes()
+        StartDevice("0.15")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.BasisSoft13.Checked = True
+                form.slot4b.Checked = True
+                form.slot8b.Checked = True
+                form.SetSlots.PerformClick()
+                Assert.Contains("base S<8><128><128>: mask 8080 routed 8", DeviceSaid())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub QuickShowVersionFindsFtdbCards()
+        StartDevice("0.12", "1=FTDB/01.23", "3=TDB/01.20")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.ShowVersion.PerformClick()
+                Assert.Equal("FTDB 1.23", form.slot1alabel.Text)
+                Assert.Equal(Drawing.Color.ForestGreen, form.slot1.ForeColor)
+                Assert.Equal(" no con", form.slot2alabel.Text)
+                Assert.Equal(Drawing.Color.Red, form.slot2.ForeColor)
+                Assert.Contains("slot 1 FTDB ver:1.23", form.Infotext.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EinzelUpdateSendsTheImageByXModemAndShowVersionReportsIt()
+        StartDevice("0.12", "1=TDB/01.20", "3=FTDB/01.23")
+        ClearImages()
+        MakeImage(IO.Path.Combine(DataFolder, "DH8TWIN TDB Ver   01.24.img"), "TDB", "01.24", 3500)
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.slot1.Checked = True
+                form.SetSlots.PerformClick()
+                form.Updatebut.PerformClick()
+                Assert.Equal("Update successful!", form.updatelabel.Text)
+                Assert.Contains("card 1: flashed 3500 bytes, version 01.24", DeviceSaid())
+                Assert.DoesNotContain("rejected", DeviceSaid())
+                form.slot2.Checked = True
+                form.ShowVersionQuickBut.Checked = False
+                Raise(form, "GetVersion", "", True)
+                Assert.Equal("TDB  01.24", form.slot1alabel.Text)
+                Assert.Equal("FTDB 01.23", form.slot2alabel.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EinzelUpdateWithoutAnImageAsksForOneAndFails()
+        StartDevice("0.12", "1=TDB/01.20")
+        ClearImages()
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                Dim seen As New List(Of String)
+                Answer(Sub(dialog)
+                           seen.Add(MessageText(dialog))
+                           dialog.Close()
+                       End Sub)
+                form.slot1.Checked = True
+                form.SetSlots.PerformClick()
+                form.Updatebut.PerformClick()
+                Assert.Equal("Update Failed!", form.updatelabel.Text)
+                Assert.Equal("File not found!", seen.Last())
+                Assert.Equal(2, seen.Count)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CancelStopsTheTransfer()
+        StartDevice("0.12", "1=FTDB/01.20")
+        ClearImages()
+        MakeImage(IO.Path.Combine(DataFolder, "DH8TWIN FTDB Ver  01.24.img"), "FTDB", "01.24", 100000)
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                Dim watch As New Timer With {.Interval = 100}
+                AddHandler watch.Tick, Sub() If form.bar.Value >= 5 Then form.Cancelbut.PerformClick()
+                watch.Start()
+                form.slot1.Checked = True
+                form.SetSlots.PerformClick()
+                form.Updatebut.PerformClick()
+                Assert.Contains("Canceld", form.Infotext.Text)
+                Assert.Equal("Update Failed!", form.updatelabel.Text)
+                Assert.Contains("card 1: transfer cancelled", DeviceSaid())
+                Assert.DoesNotContain("flashed", DeviceSaid())
+            End Sub)
+    End Sub
+End Class
