@@ -123,4 +123,103 @@ Public Class DeviceTests
                 Assert.DoesNotContain("flashed", DeviceSaid())
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub AutoUpdateOnAnOlderBaseUnitUpdatesTheFtdbCards()
+        StartDevice("0.12", "1=FTDB/01.20", "2=FTDB/01.24", "5=TDB/01.20")
+        ClearImages()
+        MakeImage(IO.Path.Combine(DataFolder, "DH8TWIN FTDB Ver  01.24.img"), "FTDB", "01.24", 2100)
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.autoupdate.PerformClick()
+                Assert.False(form.BasisSoft13.Checked)
+                Assert.Contains("card 1: flashed 2100 bytes, version 01.24", DeviceSaid())
+                Assert.Equal(Drawing.Color.Green, form.slot1.ForeColor)
+                Assert.Equal(Drawing.Color.Red, form.slot1b.ForeColor)
+                Assert.Equal(Drawing.Color.Gray, form.slot3.ForeColor)
+                Assert.Equal("FTDB 1.24", form.slot1alabel.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AutoUpdateOnBaseUnit13UpdatesTheFtdbCardsOfTheHighSlots()
+        StartDevice("0.15", "1=TDB/01.20", "15=FTDB/01.20", "16=FTDB/01.21")
+        ClearImages()
+        MakeImage(IO.Path.Combine(DataFolder, "DH8TWIN FTDB Ver  01.24.img"), "FTDB", "01.24", 2100)
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.autoupdate.PerformClick()
+                Assert.True(form.BasisSoft13.Checked)
+                Assert.Contains("card 16: flashed 2100 bytes, version 01.24", DeviceSaid())
+                Assert.Equal(Drawing.Color.Green, form.slot8.ForeColor)
+                Assert.Equal(Drawing.Color.Green, form.slot8b.ForeColor)
+                Assert.Equal(Drawing.Color.Gray, form.slot1.ForeColor)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HiddenButton1SendsTheBaseUnitSequenceFourTimes()
+        StartDevice("0.12")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.Button1.Visible = True
+                form.Button1.PerformClick()
+                Assert.Equal(4, Split(DeviceSaid(), "base tx1f: mask 8040 routed 16").Length - 1)
+                Assert.DoesNotContain("Sending again", form.Infotext.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HiddenShowVersion2ShowsTypeAndVersion()
+        StartDevice("0.12", "3=FTDB/01.23")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.slot2.Checked = True
+                form.SetSlots.PerformClick()
+                form.showversions2.Visible = True
+                form.showversions2.PerformClick()
+                Assert.EndsWith("FTDB" & vbCrLf & "01.2" & vbCrLf, form.Infotext.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HiddenSetDefaultClearsTheCardsAfterConfirmation()
+        StartDevice("0.12", "1=TDB/01.20", "2=FTDB/01.23")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                Answer(Sub(box) box.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick())
+                form.slot1.Checked = True
+                form.slot1b.Checked = True
+                form.SetDefault.Visible = True
+                form.SetDefault.PerformClick()
+                Assert.Contains("card 1: settings cleared", DeviceSaid())
+                Assert.Contains("card 2: settings cleared", DeviceSaid())
+                Assert.EndsWith("base mres: mask 0 routed 0" & vbLf, DeviceSaid().Replace(vbCr, ""))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HiddenDebugTerminalSendsKeysAndShowsWhatIsReceived()
+        StartDevice("0.12", "1=TDB/01.20")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                form.slot1.Checked = True
+                form.SetSlots.PerformClick()
+                form.debugbut.Visible = True
+                form.debugbut.PerformClick()
+                Raise(form, "Infotext_KeyDown", form.Infotext, New KeyEventArgs(Keys.Escape))
+                WaitFor(Function() form.SP1.BytesToRead > 0, 3)
+                Threading.Thread.Sleep(200)
+                form.SP1_DataReceived(form.SP1, Nothing)
+                Assert.EndsWith("Press ESC to Start" & vbCrLf, form.Infotext.Text)
+                form.debugbut.PerformClick()
+                Assert.False(form.SP1.IsOpen)
+            End Sub)
+    End Sub
 End Class
