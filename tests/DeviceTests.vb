@@ -125,6 +125,24 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
+    Public Sub CancelStopsTheConnect()
+        StartDevice("0.12")
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                Dim watch As New Timer With {.Interval = 100}
+                AddHandler watch.Tick, Sub() If form.connectlabel.Text.StartsWith("Connecting") Then form.Cancelbut.PerformClick()
+                watch.Start()
+                form.slot1.Checked = True
+                form.SetSlots.PerformClick()
+                form.Updatebut.PerformClick()
+                Assert.True(form.Updatebut.Visible)
+                Assert.DoesNotContain("Not Connected", form.Infotext.Text)
+                Assert.False(form.updatelabel.Visible)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AutoUpdateOnAnOlderBaseUnitUpdatesTheFtdbCards()
         StartDevice("0.12", "1=FTDB/01.20", "2=FTDB/01.24", "5=TDB/01.20")
         ClearImages()
