@@ -7,7 +7,7 @@ Public Class Hauptform
     Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, _
                                                                             ByVal wMsg As Integer, _
                                                                             ByVal wParam As Integer, _
-                                                                            ByRef lParam As Object) As Integer
+                                                                            ByVal lParam As Integer) As Integer
 
     Const HTCAPTION As Short = 2
     Const WM_NCLBUTTONDOWN As Short = &HA1S

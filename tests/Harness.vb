@@ -116,6 +116,33 @@ Module Harness
         Return path
     End Function
 
+    'starts the built program at 150/60 with a registry of its own, waits for its window, lets xdotool act
+    'on it, and returns the position that the program saved when it ended
+    Public Function RunProgram(ByVal actions As String) As Drawing.Point
+        Dim home As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        Dim values As String = IO.Path.Combine(home, ".mono/registry/CurrentUser/software/dh8twin/values.xml")
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(values))
+        IO.File.WriteAllText(values, "<values>" & vbLf & "<value name=""left"" type=""int"">150</value>" & vbLf & "<value name=""top"" type=""int"">60</value>" & vbLf & "</values>")
+        Dim start As New ProcessStartInfo("mono", """" & GetType(Hauptform).Assembly.Location & """") With {.UseShellExecute = False}
+        start.EnvironmentVariables("HOME") = home
+        Dim program As Process = Process.Start(start)
+        Try
+            WaitFor(Function()
+                        Dim search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --name ""DH8Twin updater""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                        search.WaitForExit()
+                        Return search.ExitCode = 0
+                    End Function, 30)
+            Threading.Thread.Sleep(1000)
+            Process.Start("xdotool", actions).WaitForExit()
+            Assert.True(program.WaitForExit(20000))
+        Finally
+            If Not program.HasExited Then program.Kill()
+        End Try
+        Dim saved As XElement = XElement.Load(values)
+        Return New Drawing.Point(CInt(saved.Elements("value").First(Function(v) v.@name = "left").Value),
+                                 CInt(saved.Elements("value").First(Function(v) v.@name = "top").Value))
+    End Function
+
     Public Sub ClearImages()
         IO.Directory.CreateDirectory(DataFolder)
         For Each f As String In IO.Directory.GetFiles(DataFolder, "*.img")

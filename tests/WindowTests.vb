@@ -1,4 +1,4 @@
-'Jobs of the main window that need no device: start, help, group toggle, compact view, About, Close.
+'Jobs of the main window that need no device: start, help, group toggle, compact view, About, Close, Move window.
 Public Class WindowTests
 
     <Fact>
@@ -17,6 +17,7 @@ Public Class WindowTests
                 Assert.Equal("/dev/ttyUSB0", form.SP1.PortName)
                 Assert.Contains("File Found: DH8TWIN TDB Ver   01.24.img", form.Infotext.Text)
                 Assert.Contains("Load Firmware: Lädt Kartenfirmware von locale Datenträger", form.Infotext.Text)
+                Assert.All(form.Controls.Cast(Of Control)(), Sub(c) Assert.InRange(c.Right, 0, form.ClientSize.Width))
             End Sub)
     End Sub
 
@@ -78,29 +79,24 @@ Public Class WindowTests
 
     <Fact>
     Public Sub CloseEndsTheProgramAndSavesThePosition()
-        Dim home As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
-        Dim values As String = IO.Path.Combine(home, ".mono/registry/CurrentUser/software/dh8twin/values.xml")
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(values))
-        IO.File.WriteAllText(values, "<values>" & vbLf & "<value name=""left"" type=""int"">150</value>" & vbLf & "<value name=""top"" type=""int"">60</value>" & vbLf & "</values>")
         Dim button As Drawing.Point
         OnWindowThread(Sub() button = ShowMain().exitbut.Bounds.Location + New Drawing.Size(20, 10))
-        Dim start As New ProcessStartInfo("mono", """" & GetType(Hauptform).Assembly.Location & """") With {.UseShellExecute = False}
-        start.EnvironmentVariables("HOME") = home
-        Dim program As Process = Process.Start(start)
-        Try
-            WaitFor(Function()
-                        Dim search As Process = Process.Start(New ProcessStartInfo("xdotool", "search --name ""DH8Twin updater""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                        search.WaitForExit()
-                        Return search.ExitCode = 0
-                    End Function, 30)
-            Threading.Thread.Sleep(1000)
-            Process.Start("xdotool", "mousemove " & (150 + button.X) & " " & (60 + button.Y) & " click 1").WaitForExit()
-            Assert.True(program.WaitForExit(20000))
-        Finally
-            If Not program.HasExited Then program.Kill()
-        End Try
-        Dim saved As XElement = XElement.Load(values)
-        Assert.Equal("150", saved.Elements("value").First(Function(v) v.@name = "left").Value)
-        Assert.Equal("60", saved.Elements("value").First(Function(v) v.@name = "top").Value)
+        Dim saved As Drawing.Point = RunProgram("mousemove " & (150 + button.X) & " " & (60 + button.Y) & " click 1")
+        Assert.Equal(New Drawing.Point(150, 60), saved)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingTheBackgroundMovesTheWindow()
+        Dim button As Drawing.Point, background As New Drawing.Point(200, 180)
+        OnWindowThread(
+            Sub()
+                Dim form As Hauptform = ShowMain()
+                Assert.Null(form.GetChildAtPoint(background))
+                button = form.exitbut.Bounds.Location + New Drawing.Size(20, 10)
+            End Sub)
+        Dim saved As Drawing.Point = RunProgram("mousemove " & (150 + background.X) & " " & (60 + background.Y) & " mousedown 1 sleep 1 " &
+            "mousemove " & (250 + background.X) & " " & (110 + background.Y) & " sleep 1 mouseup 1 sleep 1 " &
+            "mousemove " & (250 + button.X) & " " & (110 + button.Y) & " click 1")
+        Assert.Equal(New Drawing.Point(250, 110), saved)
     End Sub
 End Class
