@@ -221,23 +221,50 @@ Public Class DeviceTests
             End Sub)
     End Sub
 
+    'the hidden debug terminal: card 1 routed to the PC, "Connect" pressed
+    Private Function ConnectDebugTerminal() As Hauptform
+        StartDevice("0.12", "1=TDB/01.20")
+        Dim form As Hauptform = ShowMain()
+        form.slot1.Checked = True
+        form.SetSlots.PerformClick()
+        form.debugbut.Visible = True
+        form.debugbut.PerformClick()
+        Return form
+    End Function
+
     <Fact>
     Public Sub HiddenDebugTerminalSendsKeysAndShowsWhatIsReceived()
-        StartDevice("0.12", "1=TDB/01.20")
         OnWindowThread(
             Sub()
-                Dim form As Hauptform = ShowMain()
-                form.slot1.Checked = True
-                form.SetSlots.PerformClick()
-                form.debugbut.Visible = True
-                form.debugbut.PerformClick()
+                Dim form As Hauptform = ConnectDebugTerminal()
                 Raise(form, "Infotext_KeyDown", form.Infotext, New KeyEventArgs(Keys.Escape))
-                WaitFor(Function() form.SP1.BytesToRead > 0, 3)
-                Threading.Thread.Sleep(200)
-                form.SP1_DataReceived(form.SP1, Nothing)
+                WaitFor(Function() form.Infotext.Text.EndsWith("Press ESC to Start" & vbCrLf), 5)
                 Assert.EndsWith("Press ESC to Start" & vbCrLf, form.Infotext.Text)
                 form.debugbut.PerformClick()
                 Assert.False(form.SP1.IsOpen)
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HiddenSaveToFileAppendsWhatIsReceived()
+        Dim runner As String = Environment.CurrentDirectory
+        'under Mono "C://DH8Twin debug.txt" is a path below the working directory
+        Environment.CurrentDirectory = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName(), "C:")).Parent.FullName
+        IO.File.WriteAllText("C:/DH8Twin debug.txt", "before" & vbCrLf)
+        Try
+            OnWindowThread(
+                Sub()
+                    Dim form As Hauptform = ConnectDebugTerminal()
+                    form.Savetofile.Visible = True
+                    form.Savetofile.PerformClick()
+                    Raise(form, "Infotext_KeyDown", form.Infotext, New KeyEventArgs(Keys.Escape))
+                    WaitFor(Function() IO.File.ReadAllText("C:/DH8Twin debug.txt").Contains("Press ESC"), 5)
+                    form.debugbut.PerformClick()
+                End Sub)
+            Assert.Equal("before" & vbCrLf & "Press ESC to Start" & vbCrLf, IO.File.ReadAllText("C:/DH8Twin debug.txt"))
+        Finally
+            Utilities.globalvar.savetofile = False
+            Environment.CurrentDirectory = runner
+        End Try
     End Sub
 End Class
