@@ -141,7 +141,7 @@ Class Card
                 InBootloader = False
                 Console.Error.WriteLine("card " & Position & ": firmware " & Version)
             ElseIf word = "UPDATE" Then
-                Length = Val("&H" & Split(text, " ")(1))
+                Length = CInt("&H" & Split(text, " ")(1))
                 Receiving = True
                 Block = 1
                 CLeft = 3
