@@ -529,6 +529,7 @@ exitident:
         Dim tempName As String = Replace(Mid(temp, 1, 24) + ".img", "TorleNia", "DH8TWIN", 1, -1, CompareMethod.Text)
         tempName = Replace(tempName, "FTDB DH8TWIN", "DH8TWIN FTDB", 1, -1, CompareMethod.Binary)
         tempName = Replace(tempName, "TDB DH8TWIN", "DH8TWIN TDB", 1, -1, CompareMethod.Binary)
+        Dim image() As Byte = My.Computer.FileSystem.ReadAllBytes(Filename.Text)
         'delete old img
 
         On Error GoTo 0
@@ -540,7 +541,7 @@ exitident:
             Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(I, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
                                               Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
         Next
-        FileCopy(Filename.Text, My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData + "\" + tempName)
+        My.Computer.FileSystem.WriteAllBytes(My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData + "\" + tempName, image, False)
         Filename.Text = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData + "\" + tempName
         Filename.SelectionStart = Filename.TextLength
         Filename.SelectionLength = 1

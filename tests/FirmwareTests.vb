@@ -52,6 +52,10 @@ Public Class FirmwareTests
                 form.OpenFileDialog.FileName = MakeImage(IO.Path.Combine(IO.Path.GetTempPath(), "new tdb.img"), "TDB", "01.31", 100)
                 Raise(form.OpenFileDialog, "OnFileOk", New ComponentModel.CancelEventArgs())
                 Assert.Equal({"DH8TWIN FTDB Ver  01.24.img", "DH8TWIN TDB Ver   01.31.img"}, Local())
+                'the stored copy itself, chosen again, stays
+                form.OpenFileDialog.FileName = IO.Path.Combine(DataFolder, "DH8TWIN TDB Ver   01.31.img")
+                Raise(form.OpenFileDialog, "OnFileOk", New ComponentModel.CancelEventArgs())
+                Assert.Equal({"DH8TWIN FTDB Ver  01.24.img", "DH8TWIN TDB Ver   01.31.img"}, Local())
             End Sub)
     End Sub
 
