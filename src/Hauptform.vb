@@ -192,7 +192,7 @@ Public Class Hauptform
 
         'start transfer
 tonextpacket:
-        While index <= laenge 'stop wanneer filelengt is bereikt
+        While index < laenge 'stop wanneer filelengt is bereikt
             datala.SOH = 2 'software used 1024 block
             checksum = 0
 
