@@ -925,7 +925,7 @@ dirgoto:
 
             tempdata2 = bord1 + bord2 * 256
             y = 0
-            For I = 1 To 15
+            For I = 1 To 16
                 If tempdata2 And 1 Then
                     y = I
                     Exit For
