@@ -644,7 +644,6 @@ exitident:
 
         If SP1.IsOpen Then
             If e.KeyCode = Keys.Escape Then
-                SP1.Write(Chr(e.KeyCode))
                 keybuffer = ""
             ElseIf e.KeyCode <> Keys.Enter Then
                 keybuffer = keybuffer + Chr(e.KeyCode)
