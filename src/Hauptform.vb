@@ -1366,11 +1366,11 @@ dirgoto:
     Function BytesToInfoHeader(ByVal Buf() As Byte) As Hauptform.InfoHeaderStruct
         Dim Info_Header As New InfoHeaderStruct
 
-        Info_Header.Module_Id = "&H" & Buf(0) & Buf(1) & Buf(2) & Buf(3)
+        Info_Header.Module_Id = "&H" & Buf(0).ToString("X2") & Buf(1).ToString("X2") & Buf(2).ToString("X2") & Buf(3).ToString("X2")
         Info_Header.Major_SW = Buf(4)
         Info_Header.Minor_SW = Buf(5)
 
-        Info_Header.FrontendType = Val("&H" & Buf(8) & Buf(9) & Buf(10) & Buf(11))
+        Info_Header.FrontendType = Val("&H" & Buf(8).ToString("X2") & Buf(9).ToString("X2") & Buf(10).ToString("X2") & Buf(11).ToString("X2"))
         BytesToInfoHeader = Info_Header
     End Function
 
