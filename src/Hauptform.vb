@@ -117,10 +117,10 @@ Public Class Hauptform
             If ConnectBoard(ident, Version) Then
                 UpdateBoard(ident)
             End If
-            Updatebut.Visible = True
         Catch
             MsgBox(Err().Description, vbCritical)
         End Try
+        EnableBut(True)
     End Sub
 
     Private Function SendXModem(ByVal bestand As String) As String
