@@ -56,7 +56,6 @@ Public Class Hauptform
 
     Private Function UpdateBoard(ByVal ident As String) As String
         Dim bestand As String = ""
-        Dim tempbestand As String = ""
         Dim I As String
         Dim ret As String
         EnableBut(False)
@@ -498,7 +497,6 @@ exitident:
 
     Public Sub SP1_DataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SP1.DataReceived
         Dim ReceivedData As String = ""
-        Dim x As Object = 1
 
         globalvar.Lastreceivecom = NowTimer()
         If globalvar.debugmode = True Then
@@ -555,17 +553,15 @@ exitident:
     End Sub
 
     Private Sub autoupdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles autoupdate.Click
-        Dim ident As String, Boardtype As String = "", BoardTypeFTDB As String = ""
+        Dim ident As String, BoardTypeFTDB As String = ""
         Dim Version As String = ""
-        Dim x As Object, respose As String
         Dim I As Object
-        Dim i2
 
         ident = ""
 
         Try
             SenddataDH8("rswv")
-            ShowVersion_Click(x, x)
+            ShowVersion_Click(Nothing, Nothing)
 
             EnableBut(False)
             globalvar.canceld = False
@@ -592,7 +588,7 @@ exitident:
             Next
             sleep(15000)
             EnableBut(False)
-            ShowVersion_Click(i2, i2)
+            ShowVersion_Click(Nothing, Nothing)
             For I = 1 To 16
                 If LCase(CardsArr(1, I)) = "no con" Then
                     SetSlotColor(I, Drawing.Color.Gray)
@@ -747,7 +743,6 @@ dirgoto:
     Public Sub SenddataDH8test(ByVal data As String)
         Dim response As String
         Dim I As Object, y As Double
-        Dim dif As Object
         display(data)
         SP1.Close()
         SP1.BaudRate = 115200
@@ -815,7 +810,6 @@ dirgoto:
         Dim version As Integer
         Dim response As String
         Dim I As Object, y As Double
-        Dim dif As Object
         display(data)
         SP1.Close()
         SP1.BaudRate = 115200
