@@ -419,8 +419,7 @@ exitlab:
                 sleep(10)
             Next
             If SP1.BytesToRead >= Len("Press ESC to Start") Then
-                Dim tempard As Object = SP1.ReadExisting
-                response = response & tempard
+                response = response & SP1.ReadExisting
                 If InStr(response, "Press ESC to Start", CompareMethod.Text) Then
                     sleep(100)
                 ElseIf Len(response) > 10000 Then
@@ -512,7 +511,6 @@ exitident:
         lightbulbtx.Visible = Not lightbulbrx.Visible
         lightbulbrx.Refresh()
         lightbulbtx.Refresh()
-        Exit Sub
     End Sub
 
     Private Sub ReceiveSerialData()
@@ -706,7 +704,7 @@ dirgoto:
 
     Private Sub Label2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Label2.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            Dim I As Object, respose, str As Object
+            Dim I As Object, str As Object
             str = InputBox("Password", "Upload Software")
             On Error GoTo dirgoto
             Dim ftp As New FTP.FTPclient(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\DH8Twin", "ftpserver", "ftp.strato.com/"), "www.firmware-host.example", str)
@@ -715,7 +713,7 @@ dirgoto:
                 Dim f As FTP.FTPfileInfo = d(0)
                 'Slet alle img files'
                 For Each f In d
-                    respose = ftp.FtpDelete("/software kopfstationen/firmware dh8twin/" + f.Filename)
+                    ftp.FtpDelete("/software kopfstationen/firmware dh8twin/" + f.Filename)
                 Next
             End If
 
@@ -884,7 +882,6 @@ dirgoto:
         Dim hexm, hexn, hexf, hexg As Object
         Dim tempdata2, y As Integer
         Dim I As Object
-        Dim resp As Object
         'DH8Twin updaten
         If (BasisSoft13.Checked = False) Then
             hexn = LCase(Hex(-(slot1.Checked * 1 + slot1b.Checked * 2 + slot2.Checked * 4 + slot2b.Checked * 8)))
@@ -925,8 +922,7 @@ dirgoto:
                 End If
                 tempdata2 >>= 1
             Next
-            resp = y
-            SenddataDH8("S" + Chr(resp) + Chr(bord2) + Chr(bord1))
+            SenddataDH8("S" + Chr(y) + Chr(bord2) + Chr(bord1))
         End If
         sleep(2000)
     End Sub
@@ -951,7 +947,6 @@ dirgoto:
             tempdata2 = Val("&H" & hexg & hexh & hexn & hexm)
             y = 0
             resp = 0
-            y = 0
             For I = 1 To 15
                 If tempdata2 And 1 Then
                     y = I
@@ -976,7 +971,6 @@ dirgoto:
             tempdata2 = bord1 + bord2 * 256
             y = 0
             resp = 0
-            y = 0
             For I = 1 To 15
                 If tempdata2 And 1 Then
                     y = I
@@ -1176,7 +1170,7 @@ dirgoto:
         Dim str As String = ""
         Dim str1 As String = ""
 
-        Dim respone As Object = GetBoardData(str, str1)
+        GetBoardData(str, str1)
         display(str)
         display(str1)
     End Sub
