@@ -751,7 +751,7 @@ dirgoto:
         SP1.DiscardInBuffer()
         SP1.DiscardOutBuffer()
         For I = 1 To Len(data)
-            SP1.Write(CChar(Mid(data, I, 1)))
+            SP1.Write(Mid(data, I, 1))
             sleep(20)
         Next
         y = NowTimer()
@@ -771,7 +771,7 @@ dirgoto:
             display("Sending again")
             display("received:" + response)
             For I = 1 To Len(data)
-                SP1.Write(CChar(Mid(data, I, 1)))
+                SP1.Write(Mid(data, I, 1))
                 sleep(20)
             Next
             Doevents()
@@ -785,7 +785,7 @@ dirgoto:
             If InStr(response, "o") = 0 Then
                 display(data & " try last time")
                 For I = 1 To Len(data)
-                    SP1.Write(CChar(Mid(data, I, 1)))
+                    SP1.Write(Mid(data, I, 1))
                     sleep(20)
                 Next
                 Doevents()
@@ -819,7 +819,7 @@ dirgoto:
         SP1.DiscardInBuffer()
         SP1.DiscardOutBuffer()
         For I = 1 To Len(data)
-            SP1.Write(CChar(Mid(data, I, 1)))
+            SP1.Write(Mid(data, I, 1))
             sleep(10)
         Next
         y = NowTimer()
@@ -858,7 +858,7 @@ dirgoto:
             SP1.DiscardInBuffer()
             SP1.DiscardOutBuffer()
             For I = 1 To Len(data)
-                SP1.Write(CChar(Mid(data, I, 1)))
+                SP1.Write(Mid(data, I, 1))
                 sleep(20)
             Next
             Doevents()
