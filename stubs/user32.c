@@ -1,4 +1,4 @@
-/* Stand-in for the two functions of Windows' user32 that src/Hauptform.vb declares (job 16, Move window).
+/* Stand-in for the two functions of Windows' user32 that src/Hauptform.vb declares (Move window).
    Mono loads libuser32.so from LD_LIBRARY_PATH for Lib "user32". ReleaseCapture has nothing to release
    here. SendMessageA with WM_NCLBUTTONDOWN and HTCAPTION moves the form's top-level X window with the
    pointer until the left button is released, as Windows does for a drag on a caption; Mono then updates
