@@ -1,5 +1,5 @@
 # Sourced by .ci/run and stubs/start.sh: builds and starts the stand-ins, and sets the environment that
-# Mono needs here (shared/device-protocol.md). Stand-ins: ptymodem.c (preload library: modem lines of
+# Mono needs here. Stand-ins: ptymodem.c (preload library: modem lines of
 # a pseudo-terminal), user32.c (libuser32.so: moving the window), fonts.conf (the form's font),
 # DH8TwinDevice (the base unit with its cards), and Debian's pyftpdlib as the FTP server.
 stubs=$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)

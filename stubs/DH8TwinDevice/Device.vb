@@ -1,5 +1,5 @@
-' Stand-in for the DH8Twin base unit with its TDB/FTDB cards, a device this machine does not have
-' (shared/device-protocol.md). socat joins it to a pseudo-terminal, e.g.
+' Stand-in for the DH8Twin base unit with its TDB/FTDB cards, a device this machine does not have.
+' socat joins it to a pseudo-terminal, e.g.
 '   socat pty,raw,echo=0,link=/dev/ttyUSB0 EXEC:"mono DH8TwinDevice.exe 0.15 1=TDB/01.20 4=FTDB/01.23"
 ' Arguments: the base unit's software version (its rswv answer), then position=type/version for each
 ' card (positions 1..16 = slot1, slot1b, slot2, ..., slot8b). It reads the line on standard input and
