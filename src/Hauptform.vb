@@ -432,7 +432,10 @@ exitlab:
                 Doevents()
             End If
 
-            If globalvar.canceld = True Then GoTo exitident
+            If globalvar.canceld = True Then
+                SP1.Close()
+                GoTo exitident
+            End If
             y += 1
         End While
 

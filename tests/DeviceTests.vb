@@ -139,6 +139,9 @@ Public Class DeviceTests
                 Assert.True(form.Updatebut.Visible)
                 Assert.DoesNotContain("Not Connected", form.Infotext.Text)
                 Assert.False(form.updatelabel.Visible)
+                Dim otherPort As String = form.comportbox.Items.Cast(Of String)().First(Function(port) port <> "/dev/ttyUSB0")
+                form.comportbox.SelectedItem = otherPort
+                Assert.Equal(otherPort, form.SP1.PortName)
             End Sub)
     End Sub
 
